@@ -275,7 +275,6 @@ Public Class Belrinex_ButtonPanel
         Try
             gmenuButton.Dispose()
             gToolTip.Dispose()
-            Me.Dispose()
         Catch ex As Exception
 
         Finally

@@ -154,7 +154,6 @@ Public Class RalviVia
         Try
             gmenuIcon.Dispose()
             gToolTip.Dispose()
-            Me.Dispose()
         Catch ex As Exception
             MsgBox("[RalviVia_Disposed]:" & ex.Message, MsgBoxStyle.Critical, "RalviVia")
         Finally
@@ -521,9 +520,9 @@ Public Class RalviVia
                     End If
                     intMaxRow = Me.Controls.Count \ intMaxCol
 
-                    ' Count Mod intMaxCol is never negative, so one row is always added: 8 icons
-                    ' in 4 columns give 3 rows, and 9 also give 3.
-                    If (Me.Controls.Count Mod intMaxCol) >= 0 Then
+                    ' A row is added only for a partial last row: 8 icons in 4 columns give 2
+                    ' rows, and 9 give 3.
+                    If (Me.Controls.Count Mod intMaxCol) > 0 Then
                         intMaxRow = intMaxRow + 1
                     End If
                 Case Is = enmViewMode.Vertical
@@ -533,7 +532,7 @@ Public Class RalviVia
                     End If
                     intMaxCol = Me.Controls.Count \ intMaxRow
 
-                    If (Me.Controls.Count Mod intMaxRow) >= 0 Then
+                    If (Me.Controls.Count Mod intMaxRow) > 0 Then
                         intMaxCol = intMaxCol + 1
                     End If
             End Select
