@@ -81,6 +81,35 @@ Public Class Belrinex_StretchPanel
         End If
     End Sub
 
+    Private Sub subSetInitSize()
+        '初期サイズと、各コントロールの位置・サイズ・フォントを記録します。
+        Try
+            sizLoadSize = Me.Size
+            ReDim rctCtlRect(Me.Controls.Count - 1)
+            ReDim fntCtlFont(Me.Controls.Count - 1)
+            For intLoop As Integer = 0 To Me.Controls.Count - 1
+                rctCtlRect(intLoop) = Me.Controls.Item(intLoop).Bounds
+                fntCtlFont(intLoop) = Me.Controls.Item(intLoop).Font
+            Next intLoop
+        Catch ex As Exception
+            MsgBox("[subSetInitSize]:" & ex.Message, MsgBoxStyle.Critical, "Belrinex_StretchPanel")
+        Finally
+        End Try
+    End Sub
+
+    Private Sub subSetControl()
+        '初期サイズ設定後に、コントロール数が記録と異なる場合は記録し直します。
+        Try
+            If sizLoadSize.Width = Nothing And sizLoadSize.Height = Nothing Then Exit Sub
+            If rctCtlRect Is Nothing OrElse rctCtlRect.Length <> Me.Controls.Count Then
+                subSetInitSize()
+            End If
+        Catch ex As Exception
+            MsgBox("[subSetControl]:" & ex.Message, MsgBoxStyle.Critical, "Belrinex_StretchPanel")
+        Finally
+        End Try
+    End Sub
+
     Private Sub subResize()
         'サイズ変更時の処理を行います。
         Dim dbHei As Double
