@@ -34,6 +34,19 @@ Public Class StretchPanelTests
     End Sub
 
     <Fact>
+    Public Sub ResizeAndPaintEventsStillReachHandlers()
+        Dim pnl As StretchPanel = NewPanel(NewLabel())
+        Dim intResized As Integer = 0
+        Dim intPainted As Integer = 0
+        AddHandler pnl.Resize, Sub() intResized += 1
+        AddHandler pnl.Paint, Sub() intPainted += 1
+        pnl.Size = New Size(300, 150)
+        Painted(pnl).Dispose()
+        Assert.Equal(1, intResized)
+        Assert.Equal(1, intPainted)
+    End Sub
+
+    <Fact>
     Public Sub ChildAddedAfterSizingIsScaled()
         Dim pnl As StretchPanel = NewPanel(NewLabel())
         Using frm As Form = Host(pnl, 200, 100)

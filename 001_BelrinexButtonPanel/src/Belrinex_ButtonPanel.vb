@@ -679,6 +679,8 @@ Public Class Belrinex_ButtonPanel
             ' Removal shifts every later button's index down by one. Indices the caller keeps must
             ' shift the same way.
             Me.Controls.Remove(CType(vtipButton, Control))
+            gToolTip.SetToolTip(CType(vtipButton, Control), Nothing)
+            vtipButton.Dispose()
         Catch ex As Exception
             MsgBox("[RemoveButton]:" & ex.Message, _
                     MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, _

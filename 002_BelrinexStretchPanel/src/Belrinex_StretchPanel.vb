@@ -60,6 +60,7 @@ Public Class Belrinex_StretchPanel
 
 #Region "オーナー描画"
     Protected Overrides Sub OnResize(ByVal eventargs As System.EventArgs)
+        MyBase.OnResize(eventargs)
         If Not Me.DesignMode Then
             If Me.Size.Width > 0 And Me.Size.Height > 0 Then
                 '初期サイズが、Nothingの場合
@@ -75,6 +76,7 @@ Public Class Belrinex_StretchPanel
     End Sub
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        MyBase.OnPaint(e)
         If Not Me.DesignMode Then
             '各コントロールのサイズの計算を行います。
             subSetControl()
@@ -134,7 +136,13 @@ Public Class Belrinex_StretchPanel
                 ' Fonts follow the height ratio only, so a 9pt font at ratio 1.5 becomes 13.5pt.
                 If pFontSizeStretch Then
                     '自動フォントサイズの場合
+                    Dim fntOld As Font = Me.Controls.Item(intLoop).Font
                     Me.Controls.Item(intLoop).Font = New Font(fntCtlFont(intLoop).Name, fntCtlFont(intLoop).Size * CSng(dbHei), fntCtlFont(intLoop).Style)
+                    ' 前回のサイズ変更で作ったフォントを解放します(記録したフォントと、パネルから継承したフォントは残します)。
+                    If Not fntOld Is fntCtlFont(intLoop) AndAlso Not fntOld Is Me.Font _
+                            AndAlso Not fntOld Is Me.Controls.Item(intLoop).Font Then
+                        fntOld.Dispose()
+                    End If
                 End If
             Next intLoop
         Catch ex As Exception

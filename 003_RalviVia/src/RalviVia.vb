@@ -499,6 +499,8 @@ Public Class RalviVia
 
             ' Removal shifts every later icon's index down by one.
             Me.Controls.Remove(objBtn)
+            gToolTip.SetToolTip(objBtn, Nothing)
+            objBtn.Dispose()
         Catch ex As Exception
             MsgBox("[RemoveIcon]:" & ex.Message, MsgBoxStyle.Critical, "RalviVia")
         Finally

@@ -82,8 +82,22 @@ Public Class frmBelrinexFontDlg
         If Not IsNumeric(strSize) Then strSize = pintMinSize.ToString()
         intSize = CInt(strSize)
 
+        ' 標準のスタイルを持たないフォント(太字のみなど)は、持っている最初のスタイルで表示します。
+        Dim styFont As FontStyle = FontStyle.Regular
+        Using famFont As New FontFamily(strFont)
+            For Each styTry As FontStyle In New FontStyle() {FontStyle.Regular, FontStyle.Bold, FontStyle.Italic, FontStyle.Bold Or FontStyle.Italic}
+                If famFont.IsStyleAvailable(styTry) Then
+                    styFont = styTry
+                    Exit For
+                End If
+            Next
+        End Using
+
         ' The size is in points, so item "12" previews at 12 pt.
-        lblPreview.Font = New Font(strFont, intSize)
+        Dim fntOld As Font = lblPreview.Font
+        lblPreview.Font = New Font(strFont, intSize, styFont)
+        ' 前のプレビュー用フォントを解放します(フォームから継承したフォントは残します)。
+        If Not fntOld Is Me.Font AndAlso Not fntOld Is lblPreview.Font Then fntOld.Dispose()
     End Sub
 
 End Class
