@@ -353,8 +353,8 @@ Public Class Belrinex_ButtonPanel
         Dim j As Integer
         Dim k As Integer
         Dim vintTo As Integer
-        Dim vintGroupsFill As Integer
-        Dim vinyGroups As Integer
+        Dim vintMaxRow As Integer
+        Dim vintMaxCol As Integer
         Dim vintBtnH As Integer
         Dim vintBtnW As Integer
         Dim vintIndex As Integer
@@ -366,35 +366,34 @@ Public Class Belrinex_ButtonPanel
             Me.Cursor = Cursors.Default
 
             vtipButton = CType(sender, ErryButton)
-            vintIndex = Me.Controls.GetChildIndex(CType(vtipButton, Control))
+            vintIndex = Me.Controls.GetChildIndex(vtipButton)
 
-            Call subGetButtonCnt(vintGroupsFill, vinyGroups)
+            Call subGetButtonCnt(vintMaxRow, vintMaxCol)
 
-            Call subGetButtonSize(vintGroupsFill, vinyGroups, vintBtnH, vintBtnW)
+            Call subGetButtonSize(vintMaxRow, vintMaxCol, vintBtnH, vintBtnW)
 
             vintTo = 0
-            For j = 1 To vinyGroups
+            For j = 1 To vintMaxCol
                 If vintTo > 0 Then
                     Exit For
                 End If
-                For k = 1 To vintGroupsFill
+                For k = 1 To vintMaxRow
                     vintX = vtipButton.Location.X + e.X
                     vintY = vtipButton.Location.Y + e.Y
-                    ' Columns are tested in the outer loop and rows in the inner one, because
-                    ' subGetButtonCnt returns rows first, so vintGroupsFill is the row count and
-                    ' vinyGroups the column count. The drop point is the button's location plus
-                    ' the mouse offset, giving panel coordinates.
+                    ' Columns are tested in the outer loop and rows in the inner one. The drop
+                    ' point is the button's location plus the mouse offset, giving panel
+                    ' coordinates.
                     If (vintX >= (vintBtnW + pButtonSpace) * (j - 1) And _
                             vintX <= (vintBtnW + pButtonSpace) * j) Then
                         If (vintY >= (vintBtnH + pButtonSpace) * (k - 1) And _
                                 vintY <= (vintBtnH + pButtonSpace) * k - pButtonSpace) Then
                             '上半分
-                            vintTo = vintGroupsFill * (j - 1) + k
+                            vintTo = vintMaxRow * (j - 1) + k
                             Exit For
                         ElseIf (vintY >= (vintBtnH + pButtonSpace) * k - pButtonSpace And _
                                 vintY <= (vintBtnH + pButtonSpace) * k) Then
                             '下半分
-                            vintTo = vintGroupsFill * (j - 1) + k + 1
+                            vintTo = vintMaxRow * (j - 1) + k + 1
                             Exit For
                         End If
                     End If
@@ -440,7 +439,7 @@ Public Class Belrinex_ButtonPanel
             ' opened on. The item's parent is the context menu itself.
             vmenu = sender.Parent
             vtipButton = CType(vmenu.SourceControl, ErryButton)
-            vintIndex = Me.Controls.GetChildIndex(CType(vtipButton, Control))
+            vintIndex = Me.Controls.GetChildIndex(vtipButton)
             RaiseEvent MenuPropertyClick(Me, vintIndex)
         Catch ex As Exception
             MsgBox("[menuProperty_Click]:" & ex.Message, _
@@ -465,7 +464,7 @@ Public Class Belrinex_ButtonPanel
         Try
             vmenu = CType(sender.Parent, ContextMenu)
             vtipButton = CType(vmenu.SourceControl, ErryButton)
-            vintIndex = Me.Controls.GetChildIndex(CType(vtipButton, Control))
+            vintIndex = Me.Controls.GetChildIndex(vtipButton)
             RaiseEvent MenuRemoveClick(Me, vintIndex)
         Catch ex As Exception
             MsgBox("[menuRemove_Click]:" & ex.Message, _
@@ -497,7 +496,7 @@ Public Class Belrinex_ButtonPanel
             vmenuGroups = CType(vmenuGroup.Parent, MenuItem)
             vmenu = CType(vmenuGroups.Parent, ContextMenu)
             vtipButton = CType(vmenu.SourceControl, ErryButton)
-            vintIndex = Me.Controls.GetChildIndex(CType(vtipButton, Control))
+            vintIndex = Me.Controls.GetChildIndex(vtipButton)
             ' The submenu position equals the position of the name in the array passed to
             ' ShowMenuGroup.
             vintGroupIndex = vmenuGroup.Index
@@ -585,12 +584,12 @@ Public Class Belrinex_ButtonPanel
                 End If
                 ' Anchoring only Top and Left keeps the panel from stretching the buttons;
                 ' BtnReSize sizes them instead.
-                .Anchor = (CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles))
+                .Anchor = AnchorStyles.Top Or AnchorStyles.Left
             End With
             Me.Controls.Add(vobjButton)
 
             'ツールチップの設定
-            gToolTip.SetToolTip(CType(vobjButton, Control), vstrCaption)
+            gToolTip.SetToolTip(vobjButton, vstrCaption)
 
             AddHandler vobjButton.Click, AddressOf myButton_Click
             AddHandler vobjButton.MouseEnter, AddressOf myButton_MouseEnter
@@ -649,7 +648,7 @@ Public Class Belrinex_ButtonPanel
             If Not pButtonIconOnly Then
                 vtipButton.setText(pstrBtnName)
             End If
-            gToolTip.SetToolTip(CType(vtipButton, Control), pstrBtnName)
+            gToolTip.SetToolTip(vtipButton, pstrBtnName)
             vtipButton.Image = pimgIcon
         Catch ex As Exception
             MsgBox("[ResetButton]:" & ex.Message, _
@@ -678,8 +677,8 @@ Public Class Belrinex_ButtonPanel
             System.GC.Collect()
             ' Removal shifts every later button's index down by one. Indices the caller keeps must
             ' shift the same way.
-            Me.Controls.Remove(CType(vtipButton, Control))
-            gToolTip.SetToolTip(CType(vtipButton, Control), Nothing)
+            Me.Controls.Remove(vtipButton)
+            gToolTip.SetToolTip(vtipButton, Nothing)
             vtipButton.Dispose()
         Catch ex As Exception
             MsgBox("[RemoveButton]:" & ex.Message, _
