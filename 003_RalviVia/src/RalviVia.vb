@@ -204,7 +204,7 @@ Public Class RalviVia
     Private Sub myIcon_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim intRow As Integer, intCol As Integer
         Dim ii As Integer, jj As Integer
-        Dim intMinY As Integer
+        Dim intSlot As Integer
         Dim intToIdx As Integer, intFmIdx As Integer
         Dim intX As Integer, intY As Integer
         Dim objbtn As System.Windows.Forms.Button
@@ -220,7 +220,7 @@ Public Class RalviVia
             '-------------------------------------
             '移動先を求める
             '-------------------------------------
-            intMinY = 0
+            intSlot = 0
 
             ' Finds the 1-based slot under the release point on a 25-pixel grid. Horizontal counts
             ' across rows: with 4 columns, a release at panel point (60, 30) lies in row 2, column
@@ -229,7 +229,7 @@ Public Class RalviVia
             Select Case pintViewMode
                 Case Is = enmViewMode.Horizontal
                     For ii = 1 To intRow
-                        If intMinY > 0 Then
+                        If intSlot > 0 Then
                             Exit For
                         End If
                         For jj = 1 To intCol
@@ -240,11 +240,11 @@ Public Class RalviVia
                             intY = objbtn.Location.Y + e.Y
 
                             If intY >= (gconIconHeight + gconIconSpace) * (ii - 1) And intY <= (gconIconHeight + gconIconSpace) * ii Then
-                                If intX >= (gconIconWidth + gconIconSpace) * (jj - 1) And intX <= (gconIconWidth + gconIconSpace) * jj - 1 Then
-                                    intMinY = (intCol * (ii - 1)) + jj
+                                If intX >= (gconIconWidth + gconIconSpace) * (jj - 1) And intX <= (gconIconWidth + gconIconSpace) * jj - gconIconSpace Then
+                                    intSlot = (intCol * (ii - 1)) + jj
                                     Exit For 'FOR ROOP :　内側だけを抜ける
-                                ElseIf intX >= (gconIconWidth + gconIconSpace) * jj - 1 And intX <= (gconIconWidth + gconIconSpace) * jj Then
-                                    intMinY = (intCol * (ii - 1)) + jj + 1
+                                ElseIf intX >= (gconIconWidth + gconIconSpace) * jj - gconIconSpace And intX <= (gconIconWidth + gconIconSpace) * jj Then
+                                    intSlot = (intCol * (ii - 1)) + jj + 1
                                     Exit For 'FOR ROOP :　内側だけを抜ける
                                 End If
                             End If
@@ -253,7 +253,7 @@ Public Class RalviVia
                     Next
                 Case Is = enmViewMode.Vertical
                     For jj = 1 To intCol
-                        If intMinY > 0 Then
+                        If intSlot > 0 Then
                             Exit For
                         End If
                         For ii = 1 To intRow
@@ -261,11 +261,11 @@ Public Class RalviVia
                             intY = objbtn.Location.Y + e.Y
 
                             If intX >= (gconIconWidth + gconIconSpace) * (jj - 1) And intX <= (gconIconWidth + gconIconSpace) * jj Then
-                                If intY >= (gconIconHeight + gconIconSpace) * (ii - 1) And intY <= (gconIconHeight + gconIconSpace) * ii - 1 Then
-                                    intMinY = (intRow * (jj - 1)) + ii
+                                If intY >= (gconIconHeight + gconIconSpace) * (ii - 1) And intY <= (gconIconHeight + gconIconSpace) * ii - gconIconSpace Then
+                                    intSlot = (intRow * (jj - 1)) + ii
                                     Exit For 'FOR ROOP :　内側だけを抜ける
-                                ElseIf intY >= (gconIconHeight + gconIconSpace) * ii - 1 And intY <= (gconIconHeight + gconIconSpace) * ii Then
-                                    intMinY = (intRow * (jj - 1)) + ii + 1
+                                ElseIf intY >= (gconIconHeight + gconIconSpace) * ii - gconIconSpace And intY <= (gconIconHeight + gconIconSpace) * ii Then
+                                    intSlot = (intRow * (jj - 1)) + ii + 1
                                     Exit For 'FOR ROOP :　内側だけを抜ける
                                 End If
                             End If
@@ -277,12 +277,12 @@ Public Class RalviVia
             ' Slot 0 means the point matched no cell, for example beyond the last row or column.
             ' That case, like a slot past the last icon, moves the icon to the end. Otherwise the
             ' slot becomes a 0-based child index.
-            If intMinY = 0 Or intMinY > Me.Controls.Count Then
-                intMinY = Me.Controls.Count - 1
+            If intSlot = 0 Or intSlot > Me.Controls.Count Then
+                intSlot = Me.Controls.Count - 1
             Else
-                intMinY = intMinY - 1
+                intSlot = intSlot - 1
             End If
-            intToIdx = intMinY
+            intToIdx = intSlot
 
             ' Releasing on the icon's own slot raises no IconMove.
             If intFmIdx = intToIdx Then
@@ -427,9 +427,8 @@ Public Class RalviVia
                 .ContextMenu = gmenuIcon
                 .Image = pimgIcon
                 .ImageAlign = ContentAlignment.MiddleCenter
-                ' This matches gconIconWidth and gconIconHeight. The layout and hit test assume a
-                ' 25-pixel pitch.
-                .Size = New System.Drawing.Size(24, 24)
+                ' The layout and hit test assume a 25-pixel pitch.
+                .Size = New System.Drawing.Size(gconIconWidth, gconIconHeight)
                 .TabStop = False
             End With
             ' The new button takes the last child index. Its position is set only by BtnResize,
