@@ -1,6 +1,4 @@
 Imports System.ComponentModel
-Imports System.Drawing
-Imports System.Windows.Forms
 
 Public Class Belrinex_ImageMenu
     Inherits MenuItem
@@ -120,7 +118,7 @@ Public Class Belrinex_ImageMenu
         e.ItemWidth = CInt(e.Graphics.MeasureString(text, SystemInformation.MenuFont, Integer.MaxValue, format).Width) + widthExceptText
         format.Dispose()
         ' For example, a font height of 15 gives max(15, 16) + 2 = 18.
-        e.ItemHeight = CInt(System.Math.Max(SystemInformation.MenuFont.Height, pCon_imageHeight) + 2)
+        e.ItemHeight = System.Math.Max(SystemInformation.MenuFont.Height, pCon_imageHeight) + 2
     End Sub
 
 
@@ -174,7 +172,7 @@ Public Class Belrinex_ImageMenu
         If (e.State And DrawItemState.Disabled) <> DrawItemState.None Then
             ' Disabled text is first drawn one pixel down and right in a light colour. The dark
             ' text drawn on top then looks etched.
-            e.Graphics.DrawString(Text, SystemInformation.MenuFont, SystemBrushes.ControlLightLight, CSng(point.X + 1), CSng(point.Y + 1), sfData)
+            e.Graphics.DrawString(Text, SystemInformation.MenuFont, SystemBrushes.ControlLightLight, point.X + 1, point.Y + 1, sfData)
         End If
         e.Graphics.DrawString(Text, SystemInformation.MenuFont, TextBrush, point, sfData)
     End Sub
@@ -199,43 +197,42 @@ Public Class Belrinex_ImageMenu
         If img Is Nothing Then
             Return Nothing
         End If
-        Dim bitmap2 As Bitmap
+        Dim srcBitmap As Bitmap
         ' The grey copy is one pixel wider and taller because each dark pixel also writes a light
         ' pixel at x+1, y+1. Without the extra pixel the last row and column would fall outside
         ' the bitmap.
-        Dim bitmap1 As New Bitmap(img.Width + 1, img.Height + 1)
-        bitmap2 = New Bitmap(img)
+        Dim nonBitmap As New Bitmap(img.Width + 1, img.Height + 1)
+        srcBitmap = New Bitmap(img)
         Dim y As Integer
-        For y = 0 To bitmap2.Height - 1
+        For y = 0 To srcBitmap.Height - 1
             Dim x As Integer
-            For x = 0 To bitmap2.Width - 1
-                Dim color As Color = bitmap2.GetPixel(x, y)
+            For x = 0 To srcBitmap.Width - 1
+                Dim color As Color = srcBitmap.GetPixel(x, y)
                 ' Only fully opaque pixels that are not pure white are embossed. Transparent and
                 ' white pixels stay empty.
-                If color.A = 255 And bitmap2.GetPixel(x, y).GetBrightness() < 1 Then
-                    bitmap1.SetPixel(x, y, SystemColors.ControlDark)
-                    bitmap1.SetPixel(x + 1, y + 1, SystemColors.ControlLightLight)
+                If color.A = 255 And color.GetBrightness() < 1 Then
+                    nonBitmap.SetPixel(x, y, SystemColors.ControlDark)
+                    nonBitmap.SetPixel(x + 1, y + 1, SystemColors.ControlLightLight)
                 End If
             Next x
         Next y
-        bitmap2.Dispose()
-        Return bitmap1
+        srcBitmap.Dispose()
+        Return nonBitmap
     End Function
 
     Private Shared Sub DrawImageFrame(ByVal e As DrawItemEventArgs, ByVal x As Integer, ByVal y As Integer, ByVal down As Boolean)
-        Dim p3 As Pen
-        Dim p1 As Pen
+        Dim penBottomRight As Pen
+        Dim penTopLeft As Pen
         If Not down Then
-            p1 = SystemPens.ControlLightLight
-            p3 = SystemPens.ControlDark
+            penTopLeft = SystemPens.ControlLightLight
+            penBottomRight = SystemPens.ControlDark
         Else
-            p1 = SystemPens.ControlDark
-            p3 = SystemPens.ControlLightLight
+            penTopLeft = SystemPens.ControlDark
+            penBottomRight = SystemPens.ControlLightLight
         End If
-        ' The frame sits one pixel outside the 16 by 16 image. Its top and left edges use p1, its
-        ' bottom and right edges use p3.
-        e.Graphics.DrawLines(p1, New Point() {New Point(x - 1, y + pCon_imageHeight - 1), New Point(x - 1, y - 1), New Point(x + pCon_imageWidth - 1, y - 1)})
-        e.Graphics.DrawLines(p3, New Point() {New Point(x - 1, y + pCon_imageHeight), New Point(x + pCon_imageWidth, y + pCon_imageHeight), New Point(x + pCon_imageWidth, y - 1)})
+        ' The frame sits one pixel outside the 16 by 16 image.
+        e.Graphics.DrawLines(penTopLeft, New Point() {New Point(x - 1, y + pCon_imageHeight - 1), New Point(x - 1, y - 1), New Point(x + pCon_imageWidth - 1, y - 1)})
+        e.Graphics.DrawLines(penBottomRight, New Point() {New Point(x - 1, y + pCon_imageHeight), New Point(x + pCon_imageWidth, y + pCon_imageHeight), New Point(x + pCon_imageWidth, y - 1)})
     End Sub
 
 
