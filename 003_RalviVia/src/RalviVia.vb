@@ -593,11 +593,10 @@ Public Class RalviVia
     ''' vertical fills a column of intCntY cells. With 4 columns, the fifth icon goes to (0, 25).
     ''' </summary>
     Public Sub BtnResize()
-        Dim ii As Integer, jj As Integer
+        Dim ii As Integer
         Dim intX As Integer, intY As Integer
         Dim intCntX As Integer, intCntY As Integer
         Dim objCont As System.Windows.Forms.Control
-        Dim objPoint As System.Drawing.Point
 
         '=============================================
         '横−上から下へ
